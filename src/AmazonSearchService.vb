@@ -179,7 +179,7 @@ Namespace com.amazon.soap
 
     Public Class ProductInfo
         Public TotalResults, TotalPages As String
-        <XmlElement("Details")> Public Details As Details()
+        Public Details As Details()
     End Class
 
     ''' <summary>The results of a blended search for one product line.</summary>

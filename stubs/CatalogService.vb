@@ -106,8 +106,8 @@ Public Module CatalogService
     Private Function ProductInfo(ByVal found As List(Of XElement), ByVal page As String, ByVal heavy As Boolean) As XElement()
         Dim shown As IEnumerable(Of XElement) = found
         If page IsNot Nothing Then shown = found.Skip((Math.Max(CInt(page), 1) - 1) * PageSize).Take(PageSize)
-        Return {<c:TotalResults><%= found.Count %></c:TotalResults>, <c:TotalPages><%= (found.Count + PageSize - 1) \ PageSize %></c:TotalPages>}.Concat(
-            shown.Select(Function(d) New XElement(d.Name, d.Elements().Where(Function(e) heavy OrElse LiteFields.Contains(e.Name.LocalName))))).ToArray()
+        Return {<c:TotalResults><%= found.Count %></c:TotalResults>, <c:TotalPages><%= (found.Count + PageSize - 1) \ PageSize %></c:TotalPages>,
+                <c:Details><%= shown.Select(Function(d) New XElement(d.Name, d.Elements().Where(Function(e) heavy OrElse LiteFields.Contains(e.Name.LocalName)))) %></c:Details>}
     End Function
 
     Private Function CartAnswer(ByVal operation As String, ByVal request As XElement) As XElement()
