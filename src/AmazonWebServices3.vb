@@ -433,9 +433,9 @@ Public Class AmazonWebServices3
         request.actor = actorName
         request.page = page
 
-        ' Every failure here is swallowed. That covers the service call, the count conversions and
-        ' the result copying. The caller then gets whatever products were added before the
-        ' failure, often none, and cannot tell an error from a search with no matches.
+        ' Every failure here is thrown on to the caller. That covers the service call, the count
+        ' conversions and the result copying, so an error is never taken for a search with no
+        ' matches.
         Try
             productResults = searchItem.ActorSearchRequest(request)
 
@@ -450,6 +450,7 @@ Public Class AmazonWebServices3
             productResults = Nothing
 
         Catch ex As Exception
+            Throw
         End Try
 
         request = Nothing
@@ -483,7 +484,7 @@ Public Class AmazonWebServices3
                                         ByRef totalResults As Int32) As AmazonProductCollection
 
         ' Same pattern as ActorSearch: a fresh proxy and request on every call, with errors
-        ' swallowed into a possibly empty collection.
+        ' thrown on to the caller.
         Dim request As com.amazon.soap.ArtistRequest
         Dim searchItem As com.amazon.soap.AmazonSearchService
         Dim result As AmazonProductCollection = New AmazonProductCollection
@@ -516,8 +517,8 @@ Public Class AmazonWebServices3
         request.artist = artistName
         request.page = page
 
-        ' On failure the caller gets the products added so far, and the totals keep their previous
-        ' values unless already assigned.
+        ' A failure is thrown on to the caller, and the totals keep their previous values unless
+        ' already assigned.
         Try
 
             productResults = searchItem.ArtistSearchRequest(request)
@@ -530,6 +531,7 @@ Public Class AmazonWebServices3
             productResults = Nothing
 
         Catch ex As Exception
+            Throw
         End Try
 
         request = Nothing
@@ -579,7 +581,7 @@ Public Class AmazonWebServices3
         ' The string is passed through unchanged, so the separators must be commas.
         request.asin = asinIsbn
 
-        ' Errors are swallowed, so an empty collection covers both a failure and no match.
+        ' Errors are thrown on to the caller, so an empty collection means no match.
         Try
 
             productResults = searchItem.AsinSearchRequest(request)
@@ -589,6 +591,7 @@ Public Class AmazonWebServices3
             productResults = Nothing
 
         Catch ex As Exception
+            Throw
         End Try
 
         request = Nothing
@@ -643,8 +646,8 @@ Public Class AmazonWebServices3
         request.author = authorName
         request.page = page
 
-        ' On failure the caller gets the products added so far, and the totals keep their previous
-        ' values unless already assigned.
+        ' A failure is thrown on to the caller, and the totals keep their previous values unless
+        ' already assigned.
         Try
 
             productResults = searchItem.AuthorSearchRequest(request)
@@ -657,6 +660,7 @@ Public Class AmazonWebServices3
             productResults = Nothing
 
         Catch ex As Exception
+            Throw
         End Try
 
         request = Nothing
@@ -715,8 +719,7 @@ Public Class AmazonWebServices3
             productResults = searchItem.BlendedSearchRequest(request)
 
             ' Each product line's results are appended in the order the service returns the lines,
-            ' so one collection mixes catalogs. If a later line fails, the lines already added are
-            ' kept.
+            ' so one collection mixes catalogs. If any line fails, the whole search throws.
             For Each productResult In productResults
 
                 PopulateResultsList(productResult.ProductInfo, result, searchType)
@@ -726,6 +729,7 @@ Public Class AmazonWebServices3
             productResults = Nothing
 
         Catch ex As Exception
+            Throw
         End Try
 
         request = Nothing
@@ -871,14 +875,13 @@ Public Class AmazonWebServices3
         ' U can search for a keyword under a browse node id
         If keyword.Trim.Length > 0 Then
             ' Reached only when keyword holds non-blank text, so blank or whitespace-only keywords
-            ' are never sent. The Trim in the test above runs outside the Try. A Nothing keyword
-            ' therefore throws NullReferenceException to the caller instead of returning an empty
-            ' collection.
+            ' are never sent. A Nothing keyword throws NullReferenceException to the caller at the
+            ' Trim in the test above.
             request.keywords = keyword
         End If
 
-        ' On failure the caller gets the products added so far, and the totals keep their previous
-        ' values unless already assigned.
+        ' A failure is thrown on to the caller, and the totals keep their previous values unless
+        ' already assigned.
         Try
 
             productResults = searchItem.BrowseNodeSearchRequest(request)
@@ -891,6 +894,7 @@ Public Class AmazonWebServices3
             productResults = Nothing
 
         Catch ex As Exception
+            Throw
         End Try
 
         request = Nothing
@@ -958,7 +962,8 @@ Public Class AmazonWebServices3
         request.director = directorName
         request.page = page
 
-        ' Errors are swallowed, and the totals keep their previous values unless already assigned.
+        ' Errors are thrown on to the caller, and the totals keep their previous values unless
+        ' already assigned.
         Try
 
             productResults = searchItem.DirectorSearchRequest(request)
@@ -971,6 +976,7 @@ Public Class AmazonWebServices3
             productResults = Nothing
 
         Catch ex As Exception
+            Throw
         End Try
 
         request = Nothing
@@ -1090,6 +1096,7 @@ Public Class AmazonWebServices3
             productResults = Nothing
 
         Catch ex As Exception
+            Throw
         End Try
 
         request = Nothing
@@ -1163,7 +1170,8 @@ Public Class AmazonWebServices3
         request.manufacturer = manufacturerName
         request.page = page
 
-        ' Errors are swallowed, and the totals keep their previous values unless already assigned.
+        ' Errors are thrown on to the caller, and the totals keep their previous values unless
+        ' already assigned.
         Try
 
             productResults = searchItem.ManufacturerSearchRequest(request)
@@ -1176,6 +1184,7 @@ Public Class AmazonWebServices3
             productResults = Nothing
 
         Catch ex As Exception
+            Throw
         End Try
 
         request = Nothing
@@ -1226,12 +1235,13 @@ Public Class AmazonWebServices3
 
         Try
 
-            ' Any failure here returns an empty or partly filled collection.
+            ' Any failure here is thrown on to the caller.
             productResults = searchItem.SimilaritySearchRequest(request)
             PopulateResultsList(productResults, result, searchType)
             productResults = Nothing
 
         Catch ex As Exception
+            Throw
         End Try
 
         request = Nothing
@@ -1290,7 +1300,7 @@ Public Class AmazonWebServices3
 
         request.upc = upc
 
-        ' Any failure here returns an empty or partly filled collection.
+        ' Any failure here is thrown on to the caller.
         Try
 
             productResults = searchItem.UpcSearchRequest(request)
@@ -1300,6 +1310,7 @@ Public Class AmazonWebServices3
             productResults = Nothing
 
         Catch ex As Exception
+            Throw
         End Try
 
         request = Nothing
@@ -1338,8 +1349,7 @@ Public Class AmazonWebServices3
             ' items still yields a single product.
             Return searchResults.Item(0)
         Else
-            ' Nothing covers both no match and a failed call, because AsinIsbnSearch swallows its
-            ' errors and returns an empty collection.
+            ' Nothing means no match. A failed call throws from AsinIsbnSearch instead.
             Return Nothing
         End If
 
