@@ -813,9 +813,9 @@ Public Class AmazonWebServices3
 
         Select Case searchType
             Case AmazonSearchType.Heavy
-                request.Type = "heavy"
+                request.type = "heavy"
             Case AmazonSearchType.Lite
-                request.Type = "lite"
+                request.type = "lite"
             Case Else
                 request.type = "lite"
         End Select
@@ -1023,11 +1023,11 @@ Public Class AmazonWebServices3
 
         Select Case searchType
             Case AmazonSearchType.Heavy
-                request.Type = "heavy"
+                request.type = "heavy"
             Case AmazonSearchType.Lite
-                request.Type = "lite"
+                request.type = "lite"
             Case Else
-                request.Type = "lite"
+                request.type = "lite"
         End Select
 
         ' This mapping matches BrowseNodeWithKeywordSearch and must be kept in step with it. An
@@ -1148,7 +1148,7 @@ Public Class AmazonWebServices3
             Case AmazonSearchType.Lite
                 request.type = "lite"
             Case Else
-                request.Type = "lite"
+                request.type = "lite"
         End Select
 
         ' A searchMode outside these six cases leaves mode unset.
