@@ -1400,7 +1400,6 @@ Public Class AmazonWebServices3
             cartItems(0).Quantity = qty
 
             request.Items = cartItems
-            tmpCart = New com.amazon.soap.ShoppingCart()
 
             ' No CartId or HMAC is set on this request, so the service starts a new cart. The
             ' CartId and HMAC it returns are what every later cart call in this class needs.
